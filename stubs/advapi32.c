@@ -40,17 +40,14 @@ static char *join(const char *base, const char *name)
 
 int RegOpenKeyExA(int key, const char *sub_key, int options, int sam_desired, int *result)
 {
-	char *base = NULL, *folder;
+	char *base, *folder;
 	const char *root = getenv("REGISTRY_ROOT");
 	struct stat st;
 	int i;
 
-	if ((unsigned)key == HKEY_LOCAL_MACHINE && root != NULL)
-		base = join(root, "HKEY_LOCAL_MACHINE");
-	else if (key_folder(key) != NULL)
-		base = strdup(key_folder(key));
-	if (base == NULL)
+	if ((unsigned)key != HKEY_LOCAL_MACHINE || root == NULL)
 		return ERROR_INVALID_HANDLE;
+	base = join(root, "HKEY_LOCAL_MACHINE");
 	folder = join(base, sub_key);
 	free(base);
 	if (stat(folder, &st) != 0 || !S_ISDIR(st.st_mode)) {

@@ -43,8 +43,8 @@ Public Class JobTests
         Return root
     End Function
 
-    ' Starts uninstall, returns the window's message and clicks the button
-    Private Shared Function Answer(ByVal program As Process, ByVal button As String) As String
+    ' Returns the uninstall window's message once the window shows, then clicks the button
+    Private Shared Function Answer(ByVal button As String) As String
         Dim target = Xdotool("search --sync --onlyvisible --name ^" & button & "$")
         Dim message = Xdotool("getwindowname " & Xdotool("search --name suivants"))
         Xdotool("mousemove --window " & target & " 20 20 click 1")
@@ -79,7 +79,7 @@ Public Class JobTests
     <Fact>
     Public Sub Uninstall_Oui_RemovesOnlyTheDriversThatHaveAnUninstallString()
         Dim program = Start(Registry("{USB-1}", "{MODBUS-2}", ""), "uninstall")
-        Dim message = Answer(program, "Oui")
+        Dim message = Answer("Oui")
         Assert.Contains("Driver PLCUSB", message)
         Assert.Contains("Driver Modbus", message)
         Assert.DoesNotContain("Unitelway", message)
@@ -90,7 +90,7 @@ Public Class JobTests
     <Fact>
     Public Sub Uninstall_Non_RemovesNothingAndMissingKeysAreNotListed()
         Dim program = Start(Registry(Nothing, Nothing, "{UNTLW-3}"), "uninstall")
-        Dim message = Answer(program, "Non")
+        Dim message = Answer("Non")
         Assert.Contains("Driver Unitelway", message)
         Assert.DoesNotContain("PLCUSB", message)
         Assert.DoesNotContain("Modbus", message)
