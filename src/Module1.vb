@@ -170,6 +170,7 @@ QueryValueExError:
             log_file = FSO.OpenTextFile("c:\Temp\driver.log", 8) 'appending mode
         End If
         ret = log_file.WriteLine(comment)
+        log_file.Close()
     End Function
    
     Public Sub Main()
@@ -299,9 +300,9 @@ QueryValueExError:
         string_to_modify = """" + string_to_modify
         pos_in_string = InStr(string_to_modify, "setup.exe")
         lenght_of_string = Len(string_to_modify)
-        first_part = Left(string_to_modify, pos_in_string + 9)
+        first_part = Left(string_to_modify, pos_in_string + 8)
         Dim second_part As String
-        second_part = Right(string_to_modify, lenght_of_string - pos_in_string - 9)
+        second_part = Mid(string_to_modify, pos_in_string + 10)
         add_quote = first_part + """" + " " + second_part
     End Function
 
