@@ -88,8 +88,7 @@ Module Module1
     Public Function QueryValueEx(ByVal lhKey As Integer, ByVal szValueName As String, ByRef vValue As Object) As Integer
         On Error GoTo QueryValueExError
 
-        Dim RetVal As Integer
-        Dim cch, lrc, lType, ExpandableStringsAreExpanded As Integer
+        Dim cch, lrc, lType As Integer
 
         'determine the size and type of data to be read
         lrc = RegQueryValueExNULL(lhKey, szValueName, 0, lType, 0, cch)
@@ -160,7 +159,6 @@ QueryValueExError:
         ''DEBUGGING ROUTINE PERMETTANT DE CREER UN FICHIER TRACES DANS C:\Temp
         Dim FSO As Object
         Dim log_file As Object
-        Dim ret As Short
         FSO = CreateObject("Scripting.FileSystemObject")
         If Not FSO.FileExists("c:\Temp\driver.log") Then
             ' Mode 1 here overwrites, while 8 below appends, so one file collects every traced
@@ -169,7 +167,7 @@ QueryValueExError:
         Else
             log_file = FSO.OpenTextFile("c:\Temp\driver.log", 8) 'appending mode
         End If
-        ret = log_file.WriteLine(comment)
+        log_file.WriteLine(comment)
         log_file.Close()
     End Function
    
@@ -179,7 +177,7 @@ QueryValueExError:
         On Error Resume Next
         Dim cmdline, path As String
         Dim start_pos As Short
-        Dim commandline, pseudo_path, program_files, setup_type As String
+        Dim commandline, pseudo_path, setup_type As String
         Dim test As Object
 
         commandline = ""
@@ -189,7 +187,6 @@ QueryValueExError:
         Else
             setup_type = "IS"
         End If
-        Dim w_s As Object
         'j'appelle tous les fichiers les uns a la suite des autres afin de lancer l'installation simultane
         Select Case setup_type
             Case "WISE"
@@ -293,13 +290,11 @@ QueryValueExError:
     Function add_quote(ByRef string_to_modify As String)
         Dim first_part As String
         Dim pos_in_string As Short
-        Dim lenght_of_string As Short
         pos_in_string = 0
         ' The parameter is ByRef, so the caller's variable keeps this leading quote as well as
         ' receiving the result.
         string_to_modify = """" + string_to_modify
         pos_in_string = InStr(string_to_modify, "setup.exe")
-        lenght_of_string = Len(string_to_modify)
         first_part = Left(string_to_modify, pos_in_string + 8)
         Dim second_part As String
         second_part = Mid(string_to_modify, pos_in_string + 10)
@@ -309,8 +304,7 @@ QueryValueExError:
 
     Public Function get_uninstall_drivers_string(ByRef driver_type As String)
         Dim hKey, lResult As Object
-        Dim lValueType, lSize As Integer
-        Dim sKeyName, sUName, sValue As String
+        Dim sUName As String
 
         sUName = ""
 
