@@ -178,7 +178,6 @@ QueryValueExError:
         Dim cmdline, path As String
         Dim start_pos As Short
         Dim commandline, pseudo_path, setup_type As String
-        Dim test As Object
 
         commandline = ""
         pseudo_path = ""
@@ -208,17 +207,17 @@ QueryValueExError:
             ' from the current directory or the search path.
             Case "" 'tous les drivers
                 cmdline = "cmd /c """ & "ZallanexUnitelwayDriverSuite.exe" & """"
-                test = ExecCmd(cmdline)
+                ExecCmd(cmdline)
                 cmdline = "cmd /c "" " & "ZallanexModbusDriverSuite.exe" & """"
-                test = ExecCmd(cmdline)
+                ExecCmd(cmdline)
                 cmdline = "cmd /c "" " & "ZallanexPLCUSBDriverSuite.exe" & """"
-                test = ExecCmd(cmdline)
+                ExecCmd(cmdline)
                 cmdline = "cmd /c "" " & "ZallanexTPCI57DriverSuite.exe" & """"
-                test = ExecCmd(cmdline)
+                ExecCmd(cmdline)
                 cmdline = "cmd /c "" " & "ZallanexUsbFipDriverSuite.exe" & """"
-                test = ExecCmd(cmdline)
+                ExecCmd(cmdline)
                 cmdline = "cmd /c "" " & "ZallanexXipDriverSuite.exe" & """"
-                test = ExecCmd(cmdline)
+                ExecCmd(cmdline)
             ' Only an exact, case-sensitive "uninstall" reaches this branch; any other text falls
             ' to Case Else.
             Case "uninstall"
@@ -233,15 +232,15 @@ QueryValueExError:
                         ' The uninstall string is quoted as one argument; /x removes the product
                         ' and /q runs without any interface.
                         cmdline = "cmd /c msiexec /x """ & usb_key & """ /q"
-                        test = ExecCmd(cmdline)
+                        ExecCmd(cmdline)
                     End If
                     If modbus_key <> "false" Then
                         cmdline = "cmd /c msiexec /x """ & modbus_key & """ /q"
-                        test = ExecCmd(cmdline)
+                        ExecCmd(cmdline)
                     End If
                     If unitelway_key <> "false" Then
                         cmdline = "cmd /c msiexec /x """ & unitelway_key & """ /q"
-                        test = ExecCmd(cmdline)
+                        ExecCmd(cmdline)
                     End If
                 End If
             Case Else
@@ -249,25 +248,25 @@ QueryValueExError:
                 ' options on the same line are ignored.
                 If InStr(Command(), "Default") Then
                     cmdline = "cmd /c """ & path & "ZallanexPLCUSBDriverSuite.exe" & """"
-                    test = ExecCmd(cmdline)
+                    ExecCmd(cmdline)
                     cmdline = "cmd /c """ & path & "ZallanexUnitelwayDriverSuite.exe" & """"
-                    test = ExecCmd(cmdline)
+                    ExecCmd(cmdline)
                     cmdline = "cmd /c """ & path & "ZallanexModbusDriverSuite.exe" & """"
-                    test = ExecCmd(cmdline)
+                    ExecCmd(cmdline)
                 Else
                     ' Each option is tested on its own, so several can be combined and they always
                     ' run in the order USB, UNTLW, MODBUS.
                     If InStr(Command(), "USB") Then
                         cmdline = "cmd /c """ & path & "ZallanexPLCUSBDriverSuite.exe" & """"
-                        test = ExecCmd(cmdline)
+                        ExecCmd(cmdline)
                     End If
                     If InStr(Command(), "UNTLW") Then
                         cmdline = "cmd /c """ & path & "ZallanexUnitelwayDriverSuite.exe" & """"
-                        test = ExecCmd(cmdline)
+                        ExecCmd(cmdline)
                     End If
                     If InStr(Command(), "MODBUS") Then
                         cmdline = "cmd /c """ & path & "ZallanexModbusDriverSuite.exe" & """"
-                        test = ExecCmd(cmdline)
+                        ExecCmd(cmdline)
                     End If
                 End If
         End Select
