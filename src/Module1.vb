@@ -92,9 +92,9 @@ Module Module1
 
         'determine the size and type of data to be read
         lrc = RegQueryValueExNULL(lhKey, szValueName, 0, lType, 0, cch)
-        ' Nothing is 0 for an Integer, so any non-zero status from the size query raises; the
+        ' Any status other than ERROR_SUCCESS from the size query raises; the
         ' handler resumes at the exit label and returns that status with vValue left unchanged.
-        If lrc <> Nothing Then Err.Raise(5)
+        If lrc <> ERROR_SUCCESS Then Err.Raise(5)
 
 
         Select Case lType
@@ -104,7 +104,7 @@ Module Module1
                 ' hold it and Left drops it; for "abc" cch is 4 and vValue becomes "abc".
                 sValue = New String(vbNullChar, cch)
                 lrc = RegQueryValueExString(lhKey, szValueName, 0, lType, sValue, cch)
-                If lrc = Nothing Then
+                If lrc = ERROR_SUCCESS Then
                     vValue = Left(sValue, cch - 1)
                 Else
                     vValue = Nothing
@@ -114,7 +114,7 @@ Module Module1
                 ' The size query has already set cch to the DWORD size, which this call needs to
                 ' fill lValue.
                 lrc = RegQueryValueExLong(lhKey, szValueName, 0, lType, lValue, cch)
-                If lrc = Nothing Then vValue = lValue
+                If lrc = ERROR_SUCCESS Then vValue = lValue
             ' Unsupported value types return -1 and leave vValue unchanged, so callers see them as
             ' failures.
             Case Else
