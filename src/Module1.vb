@@ -177,10 +177,10 @@ QueryValueExError:
         On Error Resume Next
         Dim cmdline, path As String
         Dim start_pos As Short
-        Dim commandline, pseudo_path, setup_type As String
+        Dim wise_path, is_path, setup_type As String
 
-        commandline = ""
-        pseudo_path = ""
+        wise_path = ""
+        is_path = ""
         If InStr(Command(), "WISE") Then
             setup_type = "WISE"
         Else
@@ -193,15 +193,15 @@ QueryValueExError:
                 ' "Drivers" is 7 characters, so start_pos + 6 keeps everything up to and including
                 ' it; for "C:\Setup\Drivers Default" start_pos is 10 and the result is
                 ' "C:\Setup\Drivers".
-                commandline = Left(Command(), start_pos + 6)
-                commandline = Replace(commandline, "UPro_data\", "")
+                wise_path = Left(Command(), start_pos + 6)
+                wise_path = Replace(wise_path, "UPro_data\", "")
             Case "IS"
                 start_pos = InStr(Command(), "Drivers")
-                pseudo_path = Left(Command(), start_pos + 6)
+                is_path = Left(Command(), start_pos + 6)
         End Select
         ' Only one of the two parts is set for a given setup type, so path is that folder with a
         ' trailing backslash.
-        path = pseudo_path & commandline & "\"
+        path = is_path & wise_path & "\"
         Select Case Command()
             ' With no arguments the six installers are started by bare name, so cmd resolves them
             ' from the current directory or the search path.
